@@ -12,9 +12,9 @@ Public Class YJK
     ''' commits its own transaction before the next one starts.
     ''' </summary>
     <CommandMethod("TcYJK")> Public Sub TcYJK()
-        ' Every runtime error in this command is skipped and the next statement runs. A step that
-        ' fails partway still reaches its Commit, and all later steps still run. The only report
-        ' is the message at the end.
+        ' Every runtime error in this command is skipped. An error inside a Using block resumes
+        ' after its End Using, so that step's Commit is skipped, but all later steps still run.
+        ' The only report is the message at the end.
         On Error Resume Next
         Dim MyDoc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim Db As Database = MyDoc.Database
@@ -310,11 +310,11 @@ Public Class YJK
                 acLyrTblRec = tr.GetObject(aid, OpenMode.ForWrite)
                 ' A layer colour whose text contains a comma is an RGB colour, and it is mapped
                 ' back to an index through the list above. Indexed colours have no comma and are
-                ' left as they are.
+                ' left as they are, and so are RGB colours that the list lacks.
                 sLayerName = Trim(acLyrTblRec.Color.ToString) '获取颜色号
                 Dim a As Short
                 a = InStr(sLayerName, ",")
-                If a > 0 Then
+                If a > 0 And AutoCadColor.Contains(sLayerName) Then
                     '将10种标准色颜色索引改为全彩设置
                     acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByColor, AutoCadColor.IndexOf(sLayerName))
                 End If

@@ -229,8 +229,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
                 End If
                 ' The bulge is the tangent of a quarter of the included angle; a negative one turns clockwise.
                 Dim angle As Double = 4 * Math.Atan(a(2)), dx As Double = b(0) - a(0), dy As Double = b(1) - a(1)
-                Dim r As Double = Math.Sqrt(dx * dx + dy * dy) / 2 / Math.Sin(angle / 2)
-                Dim h As Double = r * Math.Cos(angle / 2) / Math.Sqrt(dx * dx + dy * dy)
+                Dim chord As Double = Math.Sqrt(dx * dx + dy * dy)
+                Dim r As Double = chord / 2 / Math.Sin(angle / 2)
+                Dim h As Double = r * Math.Cos(angle / 2) / chord
                 Dim cx As Double = (a(0) + b(0)) / 2 - dy * h, cy As Double = (a(1) + b(1)) / 2 + dx * h
                 Dim startAngle As Double = Math.Atan2(a(1) - cy, a(0) - cx), endAngle As Double = Math.Atan2(b(1) - cy, b(0) - cx)
                 If a(2) < 0 Then
@@ -319,8 +320,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub SetHatchPattern(patternType As HatchPatternType, patternName As String)
             Dim files As New List(Of String) From {IO.Path.Combine(IO.Path.GetDirectoryName(New Uri(GetType(Hatch).Assembly.CodeBase).LocalPath), "acad.pat")}
             If Database?.Filename <> "" Then
-                files.Add(IO.Path.Combine(IO.Path.GetDirectoryName(Database.Filename), "acad.pat"))
-                files.Add(IO.Path.Combine(IO.Path.GetDirectoryName(Database.Filename), patternName & ".pat"))
+                Dim folder As String = IO.Path.GetDirectoryName(Database.Filename)
+                files.Add(IO.Path.Combine(folder, "acad.pat"))
+                files.Add(IO.Path.Combine(folder, patternName & ".pat"))
             End If
             If Not files.Any(Function(f) IO.File.Exists(f) AndAlso IO.File.ReadLines(f).Any(
                 Function(l) l.StartsWith("*" & patternName & ",", StringComparison.OrdinalIgnoreCase))) Then
@@ -349,8 +351,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         ''' <summary>The id of the record called name; throws when there is none.</summary>
         Default Public ReadOnly Property Item(name As String) As ObjectId
             Get
-                If Find(name) Is Nothing Then Throw New Runtime.Exception("eKeyNotFound: " & name)
-                Return Find(name).ObjectId
+                Dim record As DBObject = Find(name)
+                If record Is Nothing Then Throw New Runtime.Exception("eKeyNotFound: " & name)
+                Return record.ObjectId
             End Get
         End Property
         Public Function Add(record As SymbolTableRecord) As ObjectId

@@ -81,6 +81,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Sub
         Public Sub [Erase]()
             _IsErased = True
+            If Database?.TransactionManager.Started.Count > 0 Then Database.TransactionManager.Started.Peek().Undo.Add(Sub() _IsErased = False)
         End Sub
         Public Sub UpgradeOpen()
         End Sub
@@ -450,12 +451,13 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
-    ''' <summary>Objects added in a transaction stay only when it commits, and the transaction it is nested
-    ''' in (if any) commits too.</summary>
+    ''' <summary>Objects added in a transaction stay, and objects erased in it stay erased, only when it
+    ''' commits, and the transaction it is nested in (if any) commits too.</summary>
     Public Class Transaction
         Implements IDisposable
         Private ReadOnly Manager As TransactionManager
-        Private ReadOnly Added As New List(Of DBObject)
+        ' What takes back each object added or erased in this transaction.
+        Friend ReadOnly Undo As New List(Of Action)
         Private Committed As Boolean
 
         Friend Sub New(manager As TransactionManager)
@@ -465,7 +467,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
             Return id.GetObject(mode)
         End Function
         Public Sub AddNewlyCreatedDBObject(obj As DBObject, add As Boolean)
-            If add Then Added.Add(obj)
+            If add Then Undo.Add(Sub() obj.Owner?.Remove(obj))
         End Sub
         Public Sub Commit()
             Committed = True
@@ -473,11 +475,9 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         Public Sub Dispose() Implements IDisposable.Dispose
             Manager.Started.Pop()
             If Not Committed Then
-                For Each obj As DBObject In Added
-                    obj.Owner?.Remove(obj)
-                Next
+                Undo.ForEach(Sub(takeBack) takeBack())
             ElseIf Manager.Started.Count > 0 Then
-                Manager.Started.Peek().Added.AddRange(Added)
+                Manager.Started.Peek().Undo.AddRange(Undo)
             End If
         End Sub
     End Class

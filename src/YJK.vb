@@ -12,17 +12,19 @@ Public Class YJK
     ''' commits its own transaction before the next one starts.
     ''' </summary>
     <CommandMethod("TcYJK")> Public Sub TcYJK()
-        ' Every runtime error in this command is skipped. An error inside a Using block resumes
-        ' after its End Using, so that step's Commit is skipped, but all later steps still run.
-        ' The only report is the message at the end.
-        On Error Resume Next
+        ' A runtime error stops the command: the failing step's transaction is disposed without
+        ' its Commit, the later steps do not run, and the error is shown at the end.
+        On Error GoTo 1001
         Dim MyDoc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim Db As Database = MyDoc.Database
         Dim myDocumentLock As DocumentLock = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.LockDocument()
         Dim f As Form1
         f = New Form1()
-        ' The dialog result is not checked, so every step below runs however the dialog is closed.
-        f.ShowDialog()
+        ' The steps below run only when the dialog is confirmed with OK.
+        If f.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then
+            myDocumentLock.Dispose()
+            Exit Sub
+        End If
         Dim TextSizeStyle As String = f.ComboBox1.Text
         Dim DimStyle As String = f.ComboBox2.Text
         Dim DimText_Size As String = f.ComboBox3.Text
@@ -316,12 +318,12 @@ Public Class YJK
                 a = InStr(sLayerName, ",")
                 If a > 0 And AutoCadColor.Contains(sLayerName) Then
                     '将10种标准色颜色索引改为全彩设置
-                    acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByColor, AutoCadColor.IndexOf(sLayerName))
+                    acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByAci, AutoCadColor.IndexOf(sLayerName))
                 End If
                 ' This runs after the comma test, so this layer always ends on colour 190 whatever
                 ' it had before.
                 If acLyrTblRec.Name = "墙洞门" Then
-                    acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByLayer, 190)
+                    acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByAci, 190)
                 End If
                 ' Every layer gets the default lineweight, not only the recoloured ones.
                 acLyrTblRec.LineWeight = LineWeight.ByLineWeightDefault
@@ -346,10 +348,10 @@ Public Class YJK
                         ' ToPL3 adds the copy in its own nested transaction. The original is
                         ' erased on the next line, in this outer transaction.
                         ToPL3(ent.ObjectId)
+                        ' Only a Polyline2d is erased. 3D polylines and meshes, which the filter
+                        ' selects too, get no copy and stay.
+                        ent.Erase()
                     End If
-                    ' Every selected object is erased, including ones that are not Polyline2d and
-                    ' so got no copy from ToPL3.
-                    ent.Erase()
                 Next
             End If
             tr.Commit()
@@ -570,9 +572,8 @@ Public Class YJK
                 ss = psr.Value
                 For Each sObj As SelectedObject In ss
                     Dim ent As MText = tr.GetObject(sObj.ObjectId, OpenMode.ForWrite)
-                    ' One message box is shown per MText, and the command waits until each one is
-                    ' closed.
-                    MsgBox(ent.Text)
+                    ' The text is written to the command line, which does not wait for the user.
+                    MyDoc.Editor.WriteMessage(vbLf & "{0}", ent.Text)
                     Dim DBObCollection As DBObjectCollection = New DBObjectCollection
                     ' Exploding MText gives single-line TEXT, and the pieces are added below. That
                     ' is why this step comes before the TEXT steps: the pieces are filtered and
@@ -687,11 +688,13 @@ Public Class YJK
         ' This is queued and runs after the command returns. "Z E " zooms to extents and then
         ' REGEN runs; the spaces act as Enter.
         MyDoc.SendStringToExecute("Z E REGEN ", False, False, False)
-        ' Only the error still held in Err is shown, so at most one message appears however many
-        ' steps failed.
+1001:
+        ' The error that stopped the command is shown, and so is one that the last ShowLayer or
+        ' HideLayer call skipped, because Err still holds it.
         If Err.Number > 0 Then
             MsgBox(Err.Description)
         End If
+        myDocumentLock.Dispose()
     End Sub
     '获取文字样式的ID
     Function GetTextStyleID(ByVal StyleName As String) As ObjectId

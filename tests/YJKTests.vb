@@ -85,14 +85,18 @@ EOF
         Assert.False(Layers().Has("NoSuchLayer"))
     End Sub
 
-    <Fact>
-    Public Sub TcYJKTidiesTheSampleDrawing()
-        ' Fills in and confirms the dialog, and closes each message box.
+    Private MessageBoxes As Integer
+
+    ' Runs TcYJK on the drawing and returns the listing. The dialog is filled in and confirmed, or, unless
+    ' confirm, closed as its close box does; each message box is counted and closed.
+    Private Function RunTcYJK(drawing As String, confirm As Boolean) As String
+        MessageBoxes = 0
         Dim timer As New Windows.Forms.Timer With {.Interval = 200}
         AddHandler timer.Tick,
             Sub()
                 For Each form As Windows.Forms.Form In Windows.Forms.Application.OpenForms.Cast(Of Windows.Forms.Form)().ToList()
-                    If TypeOf form IsNot Form1 Then
+                    If TypeOf form IsNot Form1 Then MessageBoxes += 1
+                    If TypeOf form IsNot Form1 OrElse Not confirm Then
                         form.Close()
                         Continue For
                     End If
@@ -108,19 +112,25 @@ EOF
         Dim output As New IO.StringWriter, console As IO.TextWriter = System.Console.Out
         System.Console.SetOut(output)
         timer.Start()
-        Dim exitCode As Integer = RunCommand.Main({Sample, "tcyjk"})
+        Dim exitCode As Integer = RunCommand.Main({drawing, "tcyjk"})
         timer.Stop()
         System.Console.SetOut(console)
-        Dim listing As String = output.ToString()
-
         Assert.Equal(0, exitCode)
+        Return output.ToString()
+    End Function
+
+    <Fact>
+    Public Sub TcYJKTidiesTheSampleDrawing()
+        Dim listing As String = RunTcYJK(Sample, True)
+
+        Assert.Equal(0, MessageBoxes)
         For Each expected As String In {
                 "Command: Z E REGEN",
                 "LAYER 梁附加箍筋 colour 11 lineweight ByLineWeightDefault on",
                 "LAYER 楼板正筋钢筋 colour 1,2,3 lineweight ByLineWeightDefault off",
                 "LAYER 墙洞门 colour 190 lineweight ByLineWeightDefault on",
                 "LAYER Y方向梁原位标注 colour 7",
-                "LWPOLYLINE 旧多段线 0,1000 100,1000 100,1100 width 20 closed",
+                "LWPOLYLINE 旧多段线 0,1000 100,1000 100,1100 width 20 closed", "POLYLINE 三维多段线",
                 "HATCH 柱填充 pattern AN31C scale 500",
                 "LWPOLYLINE 墙边线 0,200 0,0 1000,0 1000,200 0,200 width 0 closed",
                 "LWPOLYLINE 墙边线 2000,200 2000,0 3000,0 3000,200 2000,200 width 0 closed",
@@ -131,7 +141,7 @@ EOF
                 "LINE 砼梁 0,4000 1000,4000 linetype 虚线 scale 0.0005",
                 "LINE X方向梁集中标注 0,5000 0,5100", "LINE Y方向梁集中标注 0,5000 100,5000",
                 "LINE X方向梁集中标注 0,5000 0,4900", "LINE Y方向梁集中标注 0,5000 -100,4964",
-                "TEXT 说明 ""第二行"" at 0,5500 alignment 0,0 height 250 rotation 0 style Tssd_Rein width factor 0.8",
+                "第一行" & vbCrLf & "第二行", "TEXT 说明 ""第二行"" at 0,5500 alignment 0,0 height 250 rotation 0 style Tssd_Rein width factor 0.8",
                 "TEXT 楼板正筋文字 ""C10@150""",
                 "TEXT X方向梁集中标注 ""KL1(2)""", "TEXT Y方向梁集中标注 ""200x500""",
                 "TEXT X方向梁原位标注 ""2C20"" at 0,8000 alignment 0,7950",
@@ -139,9 +149,31 @@ EOF
             Assert.Contains(expected, listing)
         Next
         Assert.Equal(2, Text.RegularExpressions.Regex.Matches(listing, "HATCH 墙填充 pattern AN31C").Count)
-        For Each gone As String In {vbLf & "POLYLINE", " 砼墙 ", "MTEXT", "C8@200"}
+        For Each gone As String In {vbLf & "POLYLINE 旧多段线", " 砼墙 ", "MTEXT", "C8@200"}
             Assert.DoesNotContain(gone, listing)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub TcYJKLeavesTheDrawingAsItIsWhenTheDialogIsClosed()
+        Dim listing As String = RunTcYJK(Sample, False)
+
+        Assert.DoesNotContain("Command: Z E REGEN", listing)
+        Assert.Contains("LAYER 墙洞门 colour 1 lineweight 30 on", listing)
+        Assert.Contains("MTEXT 说明", listing)
+    End Sub
+
+    <Fact>
+    Public Sub TcYJKStopsAtAFailingStepAndShowsTheError()
+        ' A TEXT on 砼墙 is no curve, so the wall outlines can't be made.
+        Dim drawing As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".dxf")
+        IO.File.WriteAllText(drawing, IO.File.ReadAllText(Sample).Replace("ENTITIES" & vbLf, "ENTITIES" & vbLf & "0" & vbLf & "TEXT" & vbLf & "8" & vbLf & "砼墙" & vbLf))
+        Dim listing As String = RunTcYJK(drawing, True)
+
+        Assert.Equal(1, MessageBoxes)
+        Assert.Contains("LINE 砼墙 0,0 1000,0", listing)
+        Assert.DoesNotContain("墙边线 0,200", listing)
+        Assert.Contains("MTEXT 说明", listing)
     End Sub
 
     <Fact>

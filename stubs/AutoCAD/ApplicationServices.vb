@@ -32,7 +32,8 @@ Namespace Autodesk.AutoCAD.ApplicationServices
         Public Property MdiActiveDocument As Document
 
         ''' <summary>Opens a drawing saved as ASCII DXF (UTF-8): layers, text style names and, in ENTITIES,
-        ''' LINE, LWPOLYLINE, POLYLINE with its VERTEX entities, TEXT and MTEXT. All else is passed over.</summary>
+        ''' LINE, LWPOLYLINE, POLYLINE (2D with its VERTEX entities, or 3D), TEXT and MTEXT. All else is
+        ''' passed over.</summary>
         Public Function Open(fileName As String) As Document
             Dim db As New Database With {.Filename = IO.Path.GetFullPath(fileName)}
             Dim lines As String() = IO.File.ReadAllLines(fileName)
@@ -73,7 +74,8 @@ Namespace Autodesk.AutoCAD.ApplicationServices
                         ent = pl
                     Case "ENTITIES POLYLINE"
                         polyline = New Polyline2d With {.Closed = (CInt(Group(r, 70)) And 1) = 1, .DefaultStartWidth = Val(Group(r, 40))}
-                        ent = polyline
+                        ' Flag 8 makes it a 3D polyline, whose vertices are not kept.
+                        ent = If((CInt(Group(r, 70)) And 8) = 8, New Polyline3d, polyline)
                     Case "ENTITIES VERTEX"
                         Dim vertex As New Vertex2d With {.Position = Point(r, 10), .Bulge = Val(Group(r, 42))}
                         vertex.Register(db, polyline.Vertices)

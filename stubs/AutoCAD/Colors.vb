@@ -17,8 +17,11 @@ Namespace Autodesk.AutoCAD.Colors
             Me.Index = index
             Me.Rgb = rgb
         End Sub
+        ''' <summary>ByAci takes the index, and ByLayer gives 256 whatever the index is. ByColor, an RGB colour,
+        ''' can't be made from an index.</summary>
         Public Shared Function FromColorIndex(colorMethod As ColorMethod, colorIndex As Short) As Color
-            If colorIndex < 0 OrElse colorIndex > 256 Then Throw New ArgumentOutOfRangeException(NameOf(colorIndex))
+            If colorMethod = ColorMethod.ByLayer Then Return New Color(256, -1)
+            If colorMethod = ColorMethod.ByColor OrElse colorIndex < 0 OrElse colorIndex > 256 Then Throw New ArgumentOutOfRangeException(NameOf(colorIndex))
             Return New Color(colorIndex, -1)
         End Function
         Public Shared Function FromRgb(red As Byte, green As Byte, blue As Byte) As Color

@@ -264,6 +264,16 @@ Namespace Autodesk.AutoCAD.DatabaseServices
         End Function
     End Class
 
+    ''' <summary>An old-style 3D polyline.</summary>
+    Public Class Polyline3d
+        Inherits Entity
+        Public Overrides ReadOnly Property DxfName As String
+            Get
+                Return "POLYLINE"
+            End Get
+        End Property
+    End Class
+
     Public Class Vertex2d
         Inherits Entity
         Public Property Position As Point3d

@@ -48,6 +48,10 @@ Namespace Autodesk.AutoCAD.EditorInput
         Friend Sub New(document As Document)
             Me.Document = document
         End Sub
+        ''' <summary>Writes to the command line; here to the console.</summary>
+        Public Sub WriteMessage(message As String, ParamArray parameter As Object())
+            Console.WriteLine(String.Format(message, parameter))
+        End Sub
         ''' <summary>The entities of model space, not erased, that match every value of the filter: DxfCode.Start
         ''' names the DXF name and DxfCode.LayerName the layer, each a comma-separated list of alternatives.</summary>
         Public Function SelectAll(filter As SelectionFilter) As PromptSelectionResult

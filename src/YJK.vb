@@ -314,9 +314,7 @@ Public Class YJK
                 ' back to an index through the list above. Indexed colours have no comma and are
                 ' left as they are, and so are RGB colours that the list lacks.
                 sLayerName = Trim(acLyrTblRec.Color.ToString) '获取颜色号
-                Dim a As Short
-                a = InStr(sLayerName, ",")
-                If a > 0 And AutoCadColor.Contains(sLayerName) Then
+                If InStr(sLayerName, ",") > 0 And AutoCadColor.Contains(sLayerName) Then
                     '将10种标准色颜色索引改为全彩设置
                     acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByAci, AutoCadColor.IndexOf(sLayerName))
                 End If
@@ -368,10 +366,10 @@ Public Class YJK
         If f.CheckBox5.Checked Then
             Call HideLayer("楼板正筋钢筋")
         End If
-        Dim wall_bian As ObjectId = CreateLayer("墙边线", 3, "continuous", LineWeight.ByLineWeightDefault, False, True)
+        CreateLayer("墙边线", 3, "continuous", LineWeight.ByLineWeightDefault, False, True)
         ' 13 is the LineWeight value for 0.13 mm.
-        Dim wall_Fill As ObjectId = CreateLayer("墙填充", 104, "continuous", 13, False, True)
-        Dim zhu_Fill As ObjectId = CreateLayer("柱填充", 105, "continuous", 13, False, True)
+        CreateLayer("墙填充", 104, "continuous", 13, False, True)
+        CreateLayer("柱填充", 105, "continuous", 13, False, True)
         If f.CheckBox2.Checked Then
             '柱子RC图案填充
             Using tr As Transaction = Db.TransactionManager.StartTransaction
@@ -490,7 +488,6 @@ Public Class YJK
                 Dim ss As SelectionSet
                 ss = psr.Value
                 Dim ObjIDs As ObjectId() = ss.GetObjectIds
-                Dim ObjectIdC As ObjectIdCollection = New ObjectIdCollection
                 Dim ObjID As ObjectId
                 For Each ObjID In ObjIDs
                     '修改线宽
@@ -517,7 +514,7 @@ Public Class YJK
                     Dim ent As Line = tr.GetObject(sObj.ObjectId, OpenMode.ForWrite)
                     ' ToUpper changes only Latin letters, so the Chinese layer names compare
                     ' unchanged.
-                    Dim nLayer As String = (ent.Layer.ToString).ToUpper
+                    Dim nLayer As String = ent.Layer.ToUpper
                     Select Case nLayer
                         Case "砼梁"
                             ' Only lines whose own linetype is 虚线 match. Lines that take their
@@ -622,7 +619,7 @@ Public Class YJK
                 ss = psr.Value
                 For Each sObj As SelectedObject In ss
                     Dim ent As DBText = tr.GetObject(sObj.ObjectId, OpenMode.ForWrite)
-                    Dim pType As String = ent.Layer.ToString
+                    Dim pType As String = ent.Layer
                     If pType = "梁名称编号" Or pType = "梁集中标注" Then
                         ent.VerticalMode = TextVerticalMode.TextBase
                         ' This height is replaced further down, where every TEXT gets Val(HEIGHT).
@@ -631,13 +628,9 @@ Public Class YJK
                         ' TextTop text is moved 50 units along Rotation - 90°, and all other text
                         ' along Rotation + 90°. At rotation 0 that is (0,-50) and (0,+50).
                         If ent.VerticalMode.ToString = "TextTop" Then
-                            Dim tmppoint As Point3d = ent.AlignmentPoint
-                            Dim tmppointaa As Point3d = GetPointAR(tmppoint, 50, ent.Rotation - Math.PI / 2)
-                            ent.AlignmentPoint = tmppointaa
+                            ent.AlignmentPoint = GetPointAR(ent.AlignmentPoint, 50, ent.Rotation - Math.PI / 2)
                         Else
-                            Dim tmppoint As Point3d = ent.AlignmentPoint
-                            Dim tmppointaa As Point3d = GetPointAR(tmppoint, 50, ent.Rotation + Math.PI / 2)
-                            ent.AlignmentPoint = tmppointaa
+                            ent.AlignmentPoint = GetPointAR(ent.AlignmentPoint, 50, ent.Rotation + Math.PI / 2)
                         End If
                     End If
                     ' pType was read before any layer change, so the moves below do not affect
@@ -648,7 +641,7 @@ Public Class YJK
                         ' The rotation is converted to whole degrees, and anything above 270 is
                         ' made negative so that -45..45 covers both sides of 0. For example, 5.9
                         ' rad gives 338, then -22, which goes to X. π/2 gives 90, which goes to Y.
-                        j = CLng(Int(ent.Rotation * 360 / Math.PI / 2))
+                        j = Int(ent.Rotation * 360 / Math.PI / 2)
                         If j > 270 Then
                             j = j - 360
                         End If
@@ -659,7 +652,7 @@ Public Class YJK
                         End If
                     ElseIf pType = "梁原位标注" Then
                         Dim j As Long
-                        j = CLng(Int(ent.Rotation * 360 / Math.PI / 2))
+                        j = Int(ent.Rotation * 360 / Math.PI / 2)
                         If j > 270 Then
                             j = j - 360
                         End If
@@ -714,8 +707,7 @@ Public Class YJK
     Function GetPointAR(ByVal P As Point3d, ByVal L As Double, ByVal A As Double) As Point3d
         ' Gives the point at distance L and angle A (in radians) from P, keeping Z. For example, P
         ' (0,0), L 50 and A π/2 give (0,50).
-        Dim P1 As Point3d = New Point3d(P.X + Math.Cos(A) * L, P.Y + Math.Sin(A) * L, P.Z)
-        Return P1
+        Return New Point3d(P.X + Math.Cos(A) * L, P.Y + Math.Sin(A) * L, P.Z)
     End Function
     '显示图层
     Function ShowLayer(ByVal LayerName As String) As Integer
@@ -788,11 +780,8 @@ Public Class YJK
     ''' point becomes vertex 0 and the direction is reversed.
     ''' </summary>
     Private Sub ToPL1(ByVal ObjectIdC As ObjectIdCollection)
-        Dim ObjID As ObjectId
         Dim DB As Database = HostApplicationServices.WorkingDatabase
-        Dim Editor As Editor = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
-        For Each CurID As ObjectId In ObjectIdC
-            ObjID = CurID
+        For Each ObjID As ObjectId In ObjectIdC
             '开始一个事务处理
             Using TR As Transaction = DB.TransactionManager.StartTransaction
                 Dim line As Line = TR.GetObject(ObjID, OpenMode.ForWrite, True)
@@ -817,20 +806,19 @@ Public Class YJK
     ''' </summary>
     Private Sub ToPL3(ByVal ID As ObjectId)
         Dim DB As Database = HostApplicationServices.WorkingDatabase
-        Dim Editor As Editor = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         Using TR As Transaction = DB.TransactionManager.StartTransaction
             '获取二维多段线
             Dim e2dPline As Polyline2d = TR.GetObject(ID, OpenMode.ForWrite, True)
             Dim ver2dEn As System.Collections.IEnumerator = e2dPline.GetEnumerator
             Dim defaultWidth As Double = e2dPline.DefaultStartWidth
-            Dim index As Long = 0
+            Dim index As Integer = 0
             Dim pline As New Polyline()
             While ver2dEn.MoveNext
-                Dim ver2dId As ObjectId = CType(ver2dEn.Current, ObjectId)
+                Dim ver2dId As ObjectId = ver2dEn.Current
                 Dim ver2d As Vertex2d = ver2dId.GetObject(OpenMode.ForRead)
                 Dim vPt As Point3d = e2dPline.VertexPosition(ver2d)
                 Dim vBulge As Double = ver2d.Bulge
-                pline.AddVertexAt(CType(index, Integer), _
+                pline.AddVertexAt(index, _
                  vPt.Convert2d(New Plane()), vBulge, defaultWidth, defaultWidth)
                 index += 1
             End While
@@ -847,23 +835,19 @@ Public Class YJK
         ' Builds one closed outline from the curves in ObjectIdC, then recurses for the curves
         ' left over. The chain starts with the first curve. A later curve whose start or end lies
         ' within 1 drawing unit of either chain end adds its other end there. Only end points are
-        ' used, so arcs become straight chords. ObjectIdCC is the same object as ObjectIdC, so the
+        ' used, so arcs become straight chords. Curves are removed from ObjectIdC itself, so the
         ' caller's collection ends up empty.
-        Dim Editor As Editor = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument.Editor
         Dim pline As New Polyline
-        Dim ObjectIdCC As ObjectIdCollection = ObjectIdC
         Dim UNDEL As Boolean = True
         Dim DB As Database = HostApplicationServices.WorkingDatabase
         While UNDEL
-            For Each CurID As ObjectId In ObjectIdCC
-                Dim ObjID As ObjectId = CurID
+            For Each ObjID As ObjectId In ObjectIdC
                 Using tr As Transaction = DB.TransactionManager.StartTransaction
                     Dim line As Curve = tr.GetObject(ObjID, OpenMode.ForWrite, False)
-                    Dim typeStr As String = line.[GetType]().Name
                     If pline.NumberOfVertices = 0 Then
                         pline.AddVertexAt(0, line.StartPoint.Convert2d(New Plane()), 0, 0, 0)
                         pline.AddVertexAt(1, line.EndPoint.Convert2d(New Plane()), 0, 0, 0)
-                        ObjectIdCC.Remove(ObjID)
+                        ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         ' Jumping out right after a Remove keeps the For Each from going on over a
                         ' changed collection. The scan then starts again from the first remaining
@@ -873,25 +857,25 @@ Public Class YJK
                     End If
                     If line.StartPoint.DistanceTo(pline.GetPoint3dAt(0)) <= 1 Then
                         pline.AddVertexAt(0, line.EndPoint.Convert2d(New Plane()), 0, 0, 0)
-                        ObjectIdCC.Remove(ObjID)
+                        ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         GoTo 1002
                     End If
                     If line.EndPoint.DistanceTo(pline.GetPoint3dAt(0)) <= 1 Then
                         pline.AddVertexAt(0, line.StartPoint.Convert2d(New Plane()), 0, 0, 0)
-                        ObjectIdCC.Remove(ObjID)
+                        ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         GoTo 1002
                     End If
                     If line.StartPoint.DistanceTo(pline.GetPoint3dAt(pline.NumberOfVertices - 1)) <= 1 Then
                         pline.AddVertexAt(pline.NumberOfVertices, line.EndPoint.Convert2d(New Plane()), 0, 0, 0)
-                        ObjectIdCC.Remove(ObjID)
+                        ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         GoTo 1002
                     End If
                     If line.EndPoint.DistanceTo(pline.GetPoint3dAt(pline.NumberOfVertices - 1)) <= 1 Then
                         pline.AddVertexAt(pline.NumberOfVertices, line.StartPoint.Convert2d(New Plane()), 0, 0, 0)
-                        ObjectIdCC.Remove(ObjID)
+                        ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         GoTo 1002
                     End If
@@ -903,7 +887,7 @@ Public Class YJK
                 End Using
             Next
 1002:
-            If ObjectIdCC.Count < 1 Then
+            If ObjectIdC.Count < 1 Then
                 UNDEL = False
             End If
         End While
@@ -921,8 +905,8 @@ Public Class YJK
         End If
         ' Each call uses up at least the first curve, so there are at most as many nested calls as
         ' curves.
-        If ObjectIdCC.Count > 0 Then
-            ToPL(ObjectIdCC, LName)
+        If ObjectIdC.Count > 0 Then
+            ToPL(ObjectIdC, LName)
         End If
     End Sub
     ''' <summary>
@@ -980,10 +964,8 @@ Public Class YJK
             acBlkTblRec = tr.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
             acBlkTblRec.AppendEntity(E)
             tr.AddNewlyCreatedDBObject(E, True)
-            Dim ObjID As ObjectId
-            ObjID = E.ObjectId
             tr.Commit()
-            Return ObjID
+            Return E.ObjectId
         End Using
     End Function
     ''' <summary>

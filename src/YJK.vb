@@ -306,17 +306,17 @@ Public Class YJK
         Using tr As Transaction = Db.TransactionManager.StartTransaction
             Dim acLyrTbl As LayerTable
             acLyrTbl = tr.GetObject(Db.LayerTableId, OpenMode.ForRead)
-            Dim sLayerName As String
+            Dim sColor As String
             For Each aid As ObjectId In acLyrTbl
                 Dim acLyrTblRec As LayerTableRecord
                 acLyrTblRec = tr.GetObject(aid, OpenMode.ForWrite)
                 ' A layer colour whose text contains a comma is an RGB colour, and it is mapped
                 ' back to an index through the list above. Indexed colours have no comma and are
                 ' left as they are, and so are RGB colours that the list lacks.
-                sLayerName = Trim(acLyrTblRec.Color.ToString) '获取颜色号
-                If InStr(sLayerName, ",") > 0 And AutoCadColor.Contains(sLayerName) Then
+                sColor = Trim(acLyrTblRec.Color.ToString) '获取颜色号
+                If InStr(sColor, ",") > 0 And AutoCadColor.Contains(sColor) Then
                     '将10种标准色颜色索引改为全彩设置
-                    acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByAci, AutoCadColor.IndexOf(sLayerName))
+                    acLyrTblRec.Color = Color.FromColorIndex(ColorMethod.ByAci, AutoCadColor.IndexOf(sColor))
                 End If
                 ' This runs after the comma test, so this layer always ends on colour 190 whatever
                 ' it had before.
@@ -343,9 +343,9 @@ Public Class YJK
                 For Each sObj As SelectedObject In ss
                     Dim ent As Entity = tr.GetObject(sObj.ObjectId, OpenMode.ForWrite)
                     If TypeOf (ent) Is Polyline2d Then
-                        ' ToPL3 adds the copy in its own nested transaction. The original is
+                        ' Pline2dToPL adds the copy in its own nested transaction. The original is
                         ' erased on the next line, in this outer transaction.
-                        ToPL3(ent.ObjectId)
+                        Pline2dToPL(ent.ObjectId)
                         ' Only a Polyline2d is erased. 3D polylines and meshes, which the filter
                         ' selects too, get no copy and stay.
                         ent.Erase()
@@ -415,9 +415,9 @@ Public Class YJK
                     ' Explode returns new entities that are not yet in the drawing, so the
                     ' original can be erased before AddEnt adds the pieces.
                     ent.Erase()
-                    Dim eee As Entity
-                    For Each eee In EntC
-                        AddEnt(eee)
+                    Dim dbent As Entity
+                    For Each dbent In EntC
+                        AddEnt(dbent)
                     Next
                 Next
             End If
@@ -471,7 +471,7 @@ Public Class YJK
                     ObjectIdC.Add(ObjID)
                 Next
                 If ObjectIdC.Count > 1 Then
-                    ToPL1(ObjectIdC)
+                    LinesToPL(ObjectIdC)
                 End If
             End If
             tr.Commit()
@@ -779,19 +779,19 @@ Public Class YJK
     ''' polyline of width 35 on the same layer. Both vertices are inserted at index 0, so the end
     ''' point becomes vertex 0 and the direction is reversed.
     ''' </summary>
-    Private Sub ToPL1(ByVal ObjectIdC As ObjectIdCollection)
+    Private Sub LinesToPL(ByVal ObjectIdC As ObjectIdCollection)
         Dim DB As Database = HostApplicationServices.WorkingDatabase
         For Each ObjID As ObjectId In ObjectIdC
             '开始一个事务处理
             Using TR As Transaction = DB.TransactionManager.StartTransaction
                 Dim line As Line = TR.GetObject(ObjID, OpenMode.ForWrite, True)
-                '获取图元类型
-                Dim typeStr As String = line.Layer
+                '获取图层
+                Dim sLayerName As String = line.Layer
                 Dim pline As New Polyline()
                 pline.AddVertexAt(0, New Point2d(line.StartPoint.X, line.StartPoint.Y), 0, 35, 35)
                 pline.AddVertexAt(0, New Point2d(line.EndPoint.X, line.EndPoint.Y), 0, 35, 35)
                 '将实体添加到模型空间
-                pline.Layer = typeStr
+                pline.Layer = sLayerName
                 AddEnt(pline)
                 '删除原对象
                 line.Erase()
@@ -804,7 +804,7 @@ Public Class YJK
     ''' bulges and the closed flag. Every vertex gets the polyline's default start width. Convert2d
     ''' with a default Plane drops Z onto the world XY plane. The original is not erased here.
     ''' </summary>
-    Private Sub ToPL3(ByVal ID As ObjectId)
+    Private Sub Pline2dToPL(ByVal ID As ObjectId)
         Dim DB As Database = HostApplicationServices.WorkingDatabase
         Using TR As Transaction = DB.TransactionManager.StartTransaction
             '获取二维多段线
@@ -843,10 +843,10 @@ Public Class YJK
         While UNDEL
             For Each ObjID As ObjectId In ObjectIdC
                 Using tr As Transaction = DB.TransactionManager.StartTransaction
-                    Dim line As Curve = tr.GetObject(ObjID, OpenMode.ForWrite, False)
+                    Dim acCurve As Curve = tr.GetObject(ObjID, OpenMode.ForWrite, False)
                     If pline.NumberOfVertices = 0 Then
-                        pline.AddVertexAt(0, line.StartPoint.Convert2d(New Plane()), 0, 0, 0)
-                        pline.AddVertexAt(1, line.EndPoint.Convert2d(New Plane()), 0, 0, 0)
+                        pline.AddVertexAt(0, acCurve.StartPoint.Convert2d(New Plane()), 0, 0, 0)
+                        pline.AddVertexAt(1, acCurve.EndPoint.Convert2d(New Plane()), 0, 0, 0)
                         ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         ' Jumping out right after a Remove keeps the For Each from going on over a
@@ -855,26 +855,26 @@ Public Class YJK
                         ' loses nothing because nothing was written.
                         GoTo 1002
                     End If
-                    If line.StartPoint.DistanceTo(pline.GetPoint3dAt(0)) <= 1 Then
-                        pline.AddVertexAt(0, line.EndPoint.Convert2d(New Plane()), 0, 0, 0)
+                    If acCurve.StartPoint.DistanceTo(pline.GetPoint3dAt(0)) <= 1 Then
+                        pline.AddVertexAt(0, acCurve.EndPoint.Convert2d(New Plane()), 0, 0, 0)
                         ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         GoTo 1002
                     End If
-                    If line.EndPoint.DistanceTo(pline.GetPoint3dAt(0)) <= 1 Then
-                        pline.AddVertexAt(0, line.StartPoint.Convert2d(New Plane()), 0, 0, 0)
+                    If acCurve.EndPoint.DistanceTo(pline.GetPoint3dAt(0)) <= 1 Then
+                        pline.AddVertexAt(0, acCurve.StartPoint.Convert2d(New Plane()), 0, 0, 0)
                         ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         GoTo 1002
                     End If
-                    If line.StartPoint.DistanceTo(pline.GetPoint3dAt(pline.NumberOfVertices - 1)) <= 1 Then
-                        pline.AddVertexAt(pline.NumberOfVertices, line.EndPoint.Convert2d(New Plane()), 0, 0, 0)
+                    If acCurve.StartPoint.DistanceTo(pline.GetPoint3dAt(pline.NumberOfVertices - 1)) <= 1 Then
+                        pline.AddVertexAt(pline.NumberOfVertices, acCurve.EndPoint.Convert2d(New Plane()), 0, 0, 0)
                         ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         GoTo 1002
                     End If
-                    If line.EndPoint.DistanceTo(pline.GetPoint3dAt(pline.NumberOfVertices - 1)) <= 1 Then
-                        pline.AddVertexAt(pline.NumberOfVertices, line.StartPoint.Convert2d(New Plane()), 0, 0, 0)
+                    If acCurve.EndPoint.DistanceTo(pline.GetPoint3dAt(pline.NumberOfVertices - 1)) <= 1 Then
+                        pline.AddVertexAt(pline.NumberOfVertices, acCurve.StartPoint.Convert2d(New Plane()), 0, 0, 0)
                         ObjectIdC.Remove(ObjID)
                         UNDEL = True
                         GoTo 1002
@@ -918,7 +918,7 @@ Public Class YJK
     Function EntityHatch(ByVal Ent As Entity, ByVal LName As String, ByVal HName As String, ByVal Scale As Double) As Entity
         Dim MyDoc As Document = Autodesk.AutoCAD.ApplicationServices.Application.DocumentManager.MdiActiveDocument
         Dim Db As Database = MyDoc.Database
-        Dim hatchId As New Hatch
+        Dim acHatch As New Hatch
         Try
             Using tr As Transaction = Db.TransactionManager.StartTransaction
                 Dim acBlkTbl As BlockTable
@@ -927,24 +927,24 @@ Public Class YJK
                 acBlkTblRec = tr.GetObject(acBlkTbl(BlockTableRecord.ModelSpace), OpenMode.ForWrite)
                 Dim ObjectIdC As ObjectIdCollection = New ObjectIdCollection
                 ObjectIdC.Add(Ent.ObjectId)
-                acBlkTblRec.AppendEntity(hatchId)
-                tr.AddNewlyCreatedDBObject(hatchId, True)
-                hatchId.SetDatabaseDefaults()
+                acBlkTblRec.AppendEntity(acHatch)
+                tr.AddNewlyCreatedDBObject(acHatch, True)
+                acHatch.SetDatabaseDefaults()
                 '设置填充比例
-                hatchId.PatternScale = Scale
+                acHatch.PatternScale = Scale
                 '设置填充图层
-                hatchId.Layer = LName
+                acHatch.Layer = LName
                 '设置为预定义的填充图案
-                hatchId.SetHatchPattern(HatchPatternType.PreDefined, HName)
+                acHatch.SetHatchPattern(HatchPatternType.PreDefined, HName)
                 '设置填充边界是否与边界相关联
-                hatchId.Associative = True
+                acHatch.Associative = True
                 ' Associative is set before this loop is added, so the hatch is tied to Ent.
-                hatchId.AppendLoop(Autodesk.AutoCAD.DatabaseServices.HatchLoopTypes.Outermost, ObjectIdC)
-                hatchId.EvaluateHatch(True)
+                acHatch.AppendLoop(Autodesk.AutoCAD.DatabaseServices.HatchLoopTypes.Outermost, ObjectIdC)
+                acHatch.EvaluateHatch(True)
                 '完成填充
                 tr.Commit()
             End Using
-            Return hatchId
+            Return acHatch
         Catch ex As Autodesk.AutoCAD.Runtime.Exception
             Return Nothing
         End Try

@@ -367,9 +367,8 @@ Public Class YJK
             Call HideLayer("楼板正筋钢筋")
         End If
         CreateLayer("墙边线", 3, "continuous", LineWeight.ByLineWeightDefault, False, True)
-        ' 13 is the LineWeight value for 0.13 mm.
-        CreateLayer("墙填充", 104, "continuous", 13, False, True)
-        CreateLayer("柱填充", 105, "continuous", 13, False, True)
+        CreateLayer("墙填充", 104, "continuous", LineWeight.LineWeight013, False, True)
+        CreateLayer("柱填充", 105, "continuous", LineWeight.LineWeight013, False, True)
         If f.CheckBox2.Checked Then
             '柱子RC图案填充
             Using tr As Transaction = Db.TransactionManager.StartTransaction

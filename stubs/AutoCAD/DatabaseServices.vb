@@ -14,6 +14,7 @@ Namespace Autodesk.AutoCAD.DatabaseServices
 
     Public Enum LineWeight
         ByLineWeightDefault = -3
+        LineWeight013 = 13
     End Enum
 
     Public Enum TextVerticalMode
